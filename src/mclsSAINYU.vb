@@ -458,7 +458,8 @@ Public Class mclsSAINYU
         strSELECT = strSELECT & "   AND MAKER   = " & mintMAKER
         strSELECT = strSELECT & "   AND HINBAN  = '" & FncSQL_Text(mstrHINBAN.TrimEnd) & "'"
 
-        If FncSQL_Read_Exec(strSELECT) = True Then
+        FncSAINYU_Get = FncSQL_Read_Exec(strSELECT)
+        If FncSAINYU_Get = True Then
             With drdMate
 
                 If .Read() Then

@@ -1,0 +1,36 @@
+-- The tables that clsSAINYU reads and writes (Oracle DDL).
+
+-- 再入荷予定ファイル
+CREATE TABLE SAINYU (
+    KAISYA  NUMBER(4),
+    MAKER   NUMBER(5),
+    HINBAN  VARCHAR2(20),
+    KUBN    NUMBER(4),
+    NDATE   VARCHAR2(10),
+    MEMO    VARCHAR2(100),
+    SETDATE NUMBER(8),
+    HENDATE NUMBER(8),
+    KOSDATE NUMBER(8),
+    KOSTIME NUMBER(6),
+    TNMTNO  NUMBER(4),
+    PGMID   VARCHAR2(20),
+    PRIMARY KEY (KAISYA, MAKER, HINBAN)
+);
+
+-- 品番マスタ
+CREATE TABLE HINBAN (
+    KAISYA  NUMBER(4),
+    MAKER   NUMBER(5),
+    HINBAN  VARCHAR2(20),
+    NM      VARCHAR2(60),
+    ITEM    NUMBER(4),
+    PRIMARY KEY (KAISYA, MAKER, HINBAN)
+);
+
+-- 部門マスタ
+CREATE TABLE BUMON (
+    KAISYA  NUMBER(4),
+    CD      NUMBER(4),
+    NM      VARCHAR2(60),
+    PRIMARY KEY (KAISYA, CD)
+);

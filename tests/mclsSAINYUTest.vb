@@ -99,7 +99,7 @@ Public Class mclsSAINYUTest
     End Sub
 
     <Fact>
-    Sub Get_ReadsEntry_MissingKeyFalse()
+    Sub Get_ReadsEntry_MissingKeyFalse_NullsReadAsZero()
         Dim sai = fncOpen(903)
         subAdd(sai, 12, "H1", 3)
         sai.subSAINYU_Clear_All()
@@ -109,11 +109,9 @@ Public Class mclsSAINYUTest
         Assert.Equal("memo H1", sai.mudtSAINYU(0).mstrMEMO)
         sai.mstrHINBAN = "NONE"
         Assert.False(sai.FncSAINYU_Get())
-    End Sub
-
-    <Fact>
-    Sub Get_NullDateAndMemoReadAsZero()
-        Dim sai = fncOpen(913)
+        ' A cleared entry stores NDATE and MEMO as null, which read back as "0".
+        sai.mstrHINBAN = "H2"
+        sai.subSAINYU_Clear_All()
         Assert.True(sai.fncSAINYU_新規())
         Assert.True(sai.FncSAINYU_Get())
         Assert.Equal("0", sai.mudtSAINYU(0).mstrNDATE)

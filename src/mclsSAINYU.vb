@@ -346,8 +346,9 @@ Public Class mclsSAINYU
                                    ByVal strHINBAN_S As String, ByVal strHINBAN_E As String)
 
         ' Covers every row in the maker and HINBAN ranges, with a null HINBAN taken as ' '. An
-        ' empty lower bound is not replaced by a space here as it is in the list queries. This
-        ' only builds the SQL and runs nothing.
+        ' empty lower bound is replaced by a space, as in the list queries. This only builds the
+        ' SQL and runs nothing.
+        If strHINBAN_S = "" Then strHINBAN_S = " "
         strSQL = strSQL & " DELETE FROM SAINYU A "
         strSQL = strSQL & "  WHERE KAISYA = " & mintKAISYA
         strSQL = strSQL & "    AND A.MAKER  BETWEEN " & intMaker_S & " AND " & intMaker_E
@@ -435,7 +436,7 @@ Public Class mclsSAINYU
 
             End With
         End If
-        drdMate.Close()
+        If Not drdMate Is Nothing Then drdMate.Close()
 
     End Function
 
@@ -475,7 +476,7 @@ Public Class mclsSAINYU
                 End If
             End With
         End If
-        drdMate.Close()
+        If Not drdMate Is Nothing Then drdMate.Close()
 
     End Function
 

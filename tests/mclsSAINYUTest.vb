@@ -96,6 +96,8 @@ Public Class mclsSAINYUTest
         subAdd(sai, 12, "H1", 0)
         sai.mstrHINBAN = "H1   "
         Assert.True(sai.FncSAINYU_Check())
+        ' A query that throws (here on a connection never opened) gives False.
+        Assert.False(New mclsSAINYU With {.mstrHINBAN = "H1"}.FncSAINYU_Check())
     End Sub
 
     <Fact>
@@ -109,6 +111,7 @@ Public Class mclsSAINYUTest
         Assert.Equal("memo H1", sai.mudtSAINYU(0).mstrMEMO)
         sai.mstrHINBAN = "NONE"
         Assert.False(sai.FncSAINYU_Get())
+        Assert.False(New mclsSAINYU With {.mstrHINBAN = "H1"}.FncSAINYU_Get())
         ' A cleared entry stores NDATE and MEMO as null, which read back as "0".
         sai.mstrHINBAN = "H2"
         sai.subSAINYU_Clear_All()
@@ -207,7 +210,7 @@ Public Class mclsSAINYUTest
         sai.subSAINYU_UpDate_SQL(strSQL(1))
         sai.mstrHINBAN = "B"
         sai.subSAINYU_Delete_SQL(strSQL(2))
-        sai.subSAINYU_Delete_SQL(strSQL(3), 2, 2, " ", "Z")
+        sai.subSAINYU_Delete_SQL(strSQL(3), 2, 2, "", "Z")
         sai.mtrnOracle = sai.mcnnMate.BeginTransaction()
         For Each strOne In strSQL
             Assert.True(sai.FncSQL_write_Exec_No(strOne))

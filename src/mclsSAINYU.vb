@@ -98,10 +98,9 @@ Public Class mclsSAINYU
                 .CommandText = strSQL
                 .Connection = mcnnMate
             End With
-            Dim intcount As Integer
 
             mcmdMate.Transaction = mtrnOracle
-            intcount = mcmdMate.ExecuteNonQuery
+            mcmdMate.ExecuteNonQuery()
             ' The change log is written only after the commit.
             mtrnOracle.Commit()
             If int処理 = C_新規 Then
@@ -137,7 +136,6 @@ Public Class mclsSAINYU
 
 
         FncSQL_write_Exec_No = True
-        Dim intcount As Integer
         Try
             With mcmdMate
                 .CommandType = CommandType.Text
@@ -148,7 +146,7 @@ Public Class mclsSAINYU
             ' failure it rolls back that whole transaction, dropping every statement already run
             ' in it.
             mcmdMate.Transaction = mtrnOracle
-            intcount = mcmdMate.ExecuteNonQuery
+            mcmdMate.ExecuteNonQuery()
             Return True
         Catch ex As Exception
             mtrnOracle.Rollback()
@@ -164,8 +162,6 @@ Public Class mclsSAINYU
     Function FncSQL_DataTable_EXEC(ByVal strSQL As String) As Boolean
 
         Dim drdMate As OracleDataReader
-        Dim lstFieldData As New ArrayList
-        Dim intFieldCnt As Integer = 0
         Try
             With mcmdMate
                 .CommandText = strSQL
@@ -193,8 +189,6 @@ Public Class mclsSAINYU
     Function FncSQL_DataTable1(ByVal strSQL As String, ByRef DBTable As DataTable) As Boolean
 
         Dim drdMate As OracleDataReader
-        Dim lstFieldData As New ArrayList
-        Dim intFieldCnt As Integer = 0
 
         FncSQL_DataTable1 = True
 

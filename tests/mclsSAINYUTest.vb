@@ -1,5 +1,5 @@
 ''' <summary>
-''' The jobs of ../shared/JOBS.md, each through mclsSAINYU as a caller uses it, against the server
+''' What a caller does with mclsSAINYU, each through the class as a caller uses it, against the server
 ''' that SAINYU_CONNECTION names. Each test keeps to a company (KAISYA) of its own.
 ''' </summary>
 Public Class mclsSAINYUTest

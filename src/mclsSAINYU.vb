@@ -368,9 +368,6 @@ Public Class mclsSAINYU
 
         ' Only element 0 of mudtSAINYU is written. New fills it through subSAINYU_Clear_All, so
         ' the array must keep at least one element.
-        Dim udtAction As Data() = mudtSAINYU
-        Dim i As Integer = 0
-
         strSQL = "INSERT INTO SAINYU( "
         strSQL = strSQL & "  KAISYA "
         strSQL = strSQL & " ,MAKER "
@@ -389,9 +386,9 @@ Public Class mclsSAINYU
         strSQL = strSQL & mintKAISYA
         strSQL = strSQL & "," & mintMAKER
         strSQL = strSQL & ",'" & FncSQL_Text(mstrHINBAN) & "'"
-        strSQL = strSQL & "," & udtAction(i).mintKUBN
-        strSQL = strSQL & ",'" & FncSQL_Text(udtAction(i).mstrNDATE) & "'"
-        strSQL = strSQL & ",'" & FncSQL_Text(udtAction(i).mstrMEMO) & "'"
+        strSQL = strSQL & "," & mudtSAINYU(0).mintKUBN
+        strSQL = strSQL & ",'" & FncSQL_Text(mudtSAINYU(0).mstrNDATE) & "'"
+        strSQL = strSQL & ",'" & FncSQL_Text(mudtSAINYU(0).mstrMEMO) & "'"
         ' Dates and times are joined unquoted, so Oracle reads them as numeric literals; a time of
         ' 09:30:05 gives 093005, read as 93005.
         strSQL = strSQL & "," & Format(Now, "yyyyMMdd")
@@ -489,9 +486,6 @@ Public Class mclsSAINYU
     'SAINYUテーブル UpdateSQL分
     Sub subSAINYU_UpDate_SQL(ByRef strSQL As String)
 
-        Dim udtAction As Data() = mudtSAINYU
-        Dim i As Integer = 0
-
         strSQL = ""
 
         strSQL = strSQL & " UPDATE SAINYU SET "
@@ -503,13 +497,13 @@ Public Class mclsSAINYU
         ' for KUBN, NDATE and MEMO. Unflagged columns keep their stored values; the stamps, TNMTNO
         ' and PGMID are always written.
         If mbln有効(4) = True Then
-            strSQL = strSQL & " ,KUBN      = " & udtAction(i).mintKUBN
+            strSQL = strSQL & " ,KUBN      = " & mudtSAINYU(0).mintKUBN
         End If
         If mbln有効(5) = True Then
-            strSQL = strSQL & " ,NDATE     = '" & FncSQL_Text(udtAction(i).mstrNDATE) & "'"
+            strSQL = strSQL & " ,NDATE     = '" & FncSQL_Text(mudtSAINYU(0).mstrNDATE) & "'"
         End If
         If mbln有効(6) = True Then
-            strSQL = strSQL & " ,MEMO      = '" & FncSQL_Text(udtAction(i).mstrMEMO) & "'"
+            strSQL = strSQL & " ,MEMO      = '" & FncSQL_Text(mudtSAINYU(0).mstrMEMO) & "'"
         End If
 
         strSQL = strSQL & " ,TNMTNO = " & mintTNMTNO
